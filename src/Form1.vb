@@ -42,8 +42,12 @@ Public Class Form1
   End Sub
 
   ' Aces are low: J, Q and K are worth 10, the others their number.
+  Private Function Value(c As Integer) As Integer
+    Return Math.Min(c, 10)
+  End Function
+
   Private Function Total(hand As List(Of Integer)) As Integer
-    Return hand.Sum(Function(c) Math.Min(c, 10))
+    Return hand.Sum(AddressOf Value)
   End Function
 
   Private Sub Take(hand As List(Of Integer))
@@ -56,7 +60,7 @@ Public Class Form1
     Dim rank = Function(c As Integer) "A 2 3 4 5 6 7 8 9 10 J Q K".Split(" "c)(c - 1)
     you.Text = "You: " & String.Join(" ", mine.Select(rank)) & " = " & Total(mine)
     comp.Text = "Computer: " & String.Join(" ", cpu.Select(rank)) & " = " & Total(cpu)
-    stats.Text = "Cards left: " & deck.Count & vbCrLf & String.Join("  ", Enumerable.Range(1, 10).Select(Function(v) v & "s: " & deck.Where(Function(c) Math.Min(c, 10) = v).Count))
+    stats.Text = "Cards left: " & deck.Count & vbCrLf & String.Join("  ", Enumerable.Range(1, 10).Select(Function(v) v & "s: " & deck.Where(Function(c) Value(c) = v).Count))
   End Sub
 
   Private Sub Finish(result As String)
@@ -78,15 +82,15 @@ Public Class Form1
 
   ' The computer picks while under 17, else sticks; once the player has stuck it plays on at once.
   Private Sub ComputerTurn()
-    Do
-      If cstuck Then
-      ElseIf Total(cpu) < 17 Then
+    Do Until cstuck
+      If Total(cpu) < 17 Then
         Take(cpu)
         If Total(cpu) > 21 Then Finish("The computer went over 21. You win!") : Return
       Else
         cstuck = True
       End If
-    Loop While istuck And Not cstuck
+      If Not istuck Then Exit Do
+    Loop
     If Not (istuck And cstuck) Then
       status.Text = If(cstuck, "The computer sticks. Your turn.", "Your turn.")
     ElseIf Total(mine) = Total(cpu) Then
