@@ -81,6 +81,8 @@ Public Class Intro
     ' Must follow the last control so the dialog height fits it plus a 10-pixel margin.
     introform.ClientSize = New Size(480, adbutton.Top + adbutton.Height + 10)
     introform.ShowDialog()
+    introform.Dispose()
+    playbtn.Dispose()
 
   End Sub
 

@@ -1,12 +1,12 @@
 Public Class GameTests
   Dim welcome As Form
 
-  ' Closes the modal welcome dialog once it is open, keeping it for the test to read.
-  Sub CloseWelcome()
+  ' Closes the modal welcome dialog once it is open, then lets read look at it before Show disposes it.
+  Sub CloseWelcome(Optional read As Action = Nothing)
     Dim t As New Timer With {.Interval = 50, .Enabled = True}
     AddHandler t.Tick, Sub()
                          welcome = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text.StartsWith("Welcome"))
-                         If welcome IsNot Nothing Then t.Stop() : welcome.Close()
+                         If welcome IsNot Nothing Then t.Stop() : welcome.Close() : read?.Invoke()
                        End Sub
   End Sub
 
@@ -41,10 +41,14 @@ Public Class GameTests
   End Function
 
   <Fact> Sub WelcomeHoldsItsButtons()
-    CloseWelcome()
+    Dim homepage As Control = Nothing, width = 0
+    CloseWelcome(Sub()
+                   homepage = welcome.Controls("homepage")
+                   width = welcome.Controls("playasia").BackgroundImage.Width
+                 End Sub)
     Call New Intro().Show()
-    Assert.NotNull(welcome.Controls("homepage"))
-    Assert.Equal(300, welcome.Controls("playasia").BackgroundImage.Width)
+    Assert.NotNull(homepage)
+    Assert.Equal(300, width)
   End Sub
 
   <Fact> Sub PickingOver21LosesAndTheStatisticsCountDown()
