@@ -32,25 +32,25 @@ Public Class Intro
 
     ' Each control's Top is the previous control's Top plus Height, so AutoSize must set Height
     ' before the next control is placed.
-    label2 = New Label With {.Font = txt_font, .Width = introform.ClientRectangle.Width, .Text = "* Take turns picking cards against the computer." & vbCrLf, .Left = 10, .Top = CInt(label5.Top + label5.Height), .AutoSize = True}
+    label2 = New Label With {.Font = txt_font, .Width = introform.ClientRectangle.Width, .Text = "* Take turns picking cards against the computer." & vbCrLf, .Left = 10, .Top = label5.Top + label5.Height, .AutoSize = True}
     label2.Text &= "* Score the highest without going over 21 to win!" & vbCrLf
     label2.Text &= "* Deck statistics are displayed to help you!" & vbCrLf
     label2.Text &= "* Aces are low (worth 1)!"
     introform.Controls.Add(label2)
 
-    label = New Label With {.Width = introform.ClientRectangle.Width, .Font = hdr_font, .Text = "Home Page", .Left = 10, .Top = CInt(label2.Top + label2.Height + 20)}
+    label = New Label With {.Width = introform.ClientRectangle.Width, .Font = hdr_font, .Text = "Home Page", .Left = 10, .Top = label2.Top + label2.Height + 20}
     introform.Controls.Add(label)
 
-    label3 = New Label With {.Font = txt_font, .AutoSize = True, .Text = "Click the button below to find updates and more applications!", .Top = CInt(label.Top + label.Height), .Left = 10}
+    label3 = New Label With {.Font = txt_font, .AutoSize = True, .Text = "Click the button below to find updates and more applications!", .Top = label.Top + label.Height, .Left = 10}
     introform.Controls.Add(label3)
 
     ' The Name is matched in ButtonClick, and the URL there must match this Text.
-    Dim quatatra As New button With {.Name = "homepage", .Text = "https://www.home-page.example", .Font = txt_font, .AutoSize = True, .Top = CInt(label3.Top + label3.Height), .Left = 10}
+    Dim quatatra As New button With {.Name = "homepage", .Text = "https://www.home-page.example", .Font = txt_font, .AutoSize = True, .Top = label3.Top + label3.Height, .Left = 10}
     AddHandler quatatra.Click, AddressOf ButtonClick
     introform.Controls.Add(quatatra)
 
 
-    label4 = New Label With {.Width = introform.ClientRectangle.Width, .Font = hdr_font, .Top = CInt(quatatra.Top + quatatra.Height + 20), .Left = 10, .Text = "Support This Application"}
+    label4 = New Label With {.Width = introform.ClientRectangle.Width, .Font = hdr_font, .Top = quatatra.Top + quatatra.Height + 20, .Left = 10, .Text = "Support This Application"}
     introform.Controls.Add(label4)
 
     rand = New Random
@@ -59,7 +59,7 @@ Public Class Intro
     label5 = New Label With {.Font = txt_font, .Width = introform.ClientRectangle.Width - 20, .MaximumSize = New Size(introform.ClientRectangle.Width - 20, 0), .AutoSize = True}
     label5.Text &= "Save money shopping online with the UK's"
     label5.Text &= " leading cashback website! Click the button below to find out more!"
-    label5.Top = CInt(label4.Top + label4.Height)
+    label5.Top = label4.Top + label4.Height
     label5.Left = 10
 
     introform.Controls.Add(label5)
