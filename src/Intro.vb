@@ -63,9 +63,9 @@ Public Class Intro
     label5.Left = 10
 
     introform.Controls.Add(label5)
-    Console.WriteLine("Pic:{0}", mypic(0))
+    Console.WriteLine("Pic:{0}", mypic(adnum))
     ' Loads an image resource embedded alongside this type.
-    Dim playbtn As Image = New Bitmap(Me.GetType, mypic(0))
+    Dim playbtn As Image = New Bitmap(Me.GetType, mypic(adnum))
     adbutton = New Button
     With adbutton
       .Name = "playasia"
@@ -104,7 +104,7 @@ Public Class Intro
       Case "homepage"
         openwebpage("https://www.home-page.example")
       Case "playasia"
-        openwebpage(url(0))
+        openwebpage(url(adnum))
     End Select
   End Sub
 
