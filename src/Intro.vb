@@ -7,7 +7,6 @@ Imports System.Drawing
 ''' Builds the welcome dialog and shows it modally. Clicking either button opens a web page.
 ''' </summary>
 Public Class Intro
-  Dim adbutton As Button
   Dim hdr_font As Font = New Font("Arial", 14, FontStyle.Bold)
   Dim txt_font As Font = New Font("Arial", 12, FontStyle.Regular)
   ''' <summary>
