@@ -44,12 +44,12 @@ Public Class Intro
     introform.Controls.Add(label3)
 
     ' The Name is matched in ButtonClick, and the URL there must match this Text.
-    Dim quatatra As New button With {.Name = "homepage", .Text = "https://www.home-page.example", .Font = txt_font, .AutoSize = True, .Top = label3.Top + label3.Height, .Left = 10}
-    AddHandler quatatra.Click, AddressOf ButtonClick
-    introform.Controls.Add(quatatra)
+    Dim homebutton As New Button With {.Name = "homepage", .Text = "https://www.home-page.example", .Font = txt_font, .AutoSize = True, .Top = label3.Top + label3.Height, .Left = 10}
+    AddHandler homebutton.Click, AddressOf ButtonClick
+    introform.Controls.Add(homebutton)
 
 
-    label4 = New Label With {.Width = introform.ClientRectangle.Width, .Font = hdr_font, .Top = quatatra.Top + quatatra.Height + 20, .Left = 10, .Text = "Support This Application"}
+    label4 = New Label With {.Width = introform.ClientRectangle.Width, .Font = hdr_font, .Top = homebutton.Top + homebutton.Height + 20, .Left = 10, .Text = "Support This Application"}
     introform.Controls.Add(label4)
 
     rand = New Random
